@@ -52,6 +52,7 @@ Imports System.Text.RegularExpressions
         _Reserved_5
         _Reserved_6
         _Reserved_7
+        Shipping_Case = Grouping
     End Enum
 
     Public Enum Tag_Type As Byte
@@ -59,6 +60,13 @@ Imports System.Text.RegularExpressions
         Pallet = 2
         ForkTruck = 62
         Unknown = 63
+        AlderexAsus = Pallet
+        Title62 = ForkTruck
+        SilverTag = Unknown
+        gsin = 3
+        msin = 4
+        gsrn = 5
+        gsin_mc_raw_tid = 6
     End Enum
 
     Public Property FilterValue As FilterValues
@@ -258,6 +266,7 @@ Imports System.Text.RegularExpressions
                                                    AddressOf DecodePalletID))
             End If
         Catch ex As Exception
+            _Valid = False
             AppLogger.LogMsg(LogLevel.Trace_1, "Failed to Parse Alderex-96 Tag - {0}",
                              ex.Message + vbCrLf + ex.ToString)
 
