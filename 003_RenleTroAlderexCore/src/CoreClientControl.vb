@@ -112,6 +112,19 @@ Public Class CoreClientControl
         Return sPath
     End Function
     ''' <summary>
+    ''' Logs in to the end point named in the configuration with the serial number as its key
+    ''' once started. Until then the station counts as not logged in.
+    ''' </summary>
+    Public Sub New(ByVal EndPointName As String, ByVal SerialNumber As String)
+        MyBase.New()
+        mRestartEvent = New ManualResetEvent(False)
+        mSetStationStatusEvent = New ManualResetEvent(False)
+        mLogOnEvent = New ManualResetEvent(False)
+        mAuthResponse = New CoreAuthResponse(ErrorCode.NoResponse, "Not logged in")
+        Init(EndPointName, SerialNumber)
+    End Sub
+
+    ''' <summary>
     ''' Exceptions are logged and swallowed, so fields set after the failing step stay Nothing.
     ''' </summary>
     Private Sub Init(ByVal EndPointName As String, ByVal SerialNumber As String)
@@ -624,8 +637,8 @@ Public Class CoreClientControl
                 Else
 
                     ' The restart request is cleared after logging off. A new CoreClient is then
-                    ' built from mEndPointName with the shared callback context, and the retry
-                    ' timer starts from zero.
+                    ' built from mEndPointName, at the remote address Restart gave if any, with the
+                    ' shared callback context, and the retry timer starts from zero.
                     If mRestartEvent.WaitOne(0, False) Then
                         Logoff()
                         mRestartEvent.Reset()
@@ -636,7 +649,11 @@ Public Class CoreClientControl
                         ' to Nothing, a client returns only through this restart path.
                         mcClient = Nothing
 
-                        mcClient = New CoreClient(mInstanceContext, mEndPointName)
+                        If String.IsNullOrEmpty(mRemoteUri) Then
+                            mcClient = New CoreClient(mInstanceContext, mEndPointName)
+                        Else
+                            mcClient = New CoreClient(mInstanceContext, mEndPointName, mRemoteUri)
+                        End If
 
                         swIsConnected = Stopwatch.StartNew()
                     End If
@@ -1048,8 +1065,13 @@ Public Class CoreClientControl
 
             End If
         Catch ex As Exception
-            ' Any failure while closing falls back to Abort so the channel is released.
-            mcClient.Abort()
+            ' Any failure while closing falls back to Abort so the channel is released. Under Mono
+            ' a client that never reached the service tries to connect again here and throws.
+            Try
+                mcClient.Abort()
+            Catch abortEx As Exception
+                AppLogger.LogMsg(LogLevel.Medium, "CoreClientControl.Logoff()...Abort caught: {0}", abortEx.Message)
+            End Try
         Finally
             mcClient = Nothing
         End Try
