@@ -58,7 +58,7 @@ Public Class frmMain
     Private GALSANOR_DestZip As String
     Private mRainRcvHistory As String
 
-    Private Sub frmMain_Load(sender As Object, e As EventArgs)
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
 
             Alderex96Factory.Register()
@@ -91,7 +91,7 @@ Public Class frmMain
     ''' The printer is stopped first so no further state change calls RegisterPrinter and creates a
     ''' new core connection while the others close.
     ''' </summary>
-    Private Sub frmMain_FormClosing(sender As Object, e As CancelEventArgs)
+    Private Sub frmMain_FormClosing(sender As Object, e As CancelEventArgs) Handles Me.FormClosing
 
         ShutdownPrinterCtrl()
 
@@ -338,6 +338,8 @@ Public Class frmMain
                 Exit Sub
             End If
 
+            UpdatePrinterState(State)
+
             ' Every Idle or PrintingLabel transition re-registers. That tears down and recreates
             ' the core connection, with a 500 ms pause on the UI thread.
             If State = PrinterControl.CtrlState.Idle Or State = PrinterControl.CtrlState.PrintingLabel Then
@@ -419,6 +421,10 @@ Public Class frmMain
 
     Private Sub Printer_OnPrintQueueEmpty(ByVal pPrinter As PrinterControl)
         'Don't care if the print queue is empty
+    End Sub
+
+    Private Sub Printer_OnLabelPrinted(ByVal pPrinter As PrinterControl)
+        ChangeMode(RunModes.Printed)
     End Sub
 
     ''' <summary>
@@ -573,8 +579,8 @@ Public Class frmMain
 #Region "options"
 
     ''' <summary>
-    ''' The entered password goes through EncryptStringSHA256 and is compared with the stored
-    ''' string. Cancelled is set only when the dialog does not return OK. Any exception returns
+    ''' The entered password goes through EncryptStringHMACSHA256AsBase64 with the key the
+    ''' Security page uses and is compared with the stored string. Cancelled is set only when the dialog does not return OK. Any exception returns
     ''' False.
     ''' </summary>
     Protected Function CheckPasswordEntry(ByVal EncryptedValidPassword As String, Optional ByRef Cancelled As Boolean = False) As Boolean
@@ -583,7 +589,7 @@ Public Class frmMain
         Try
             Using frm As New frmEnterPassword()
                 If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    If RenleTro.Utility.Security.EncryptStringSHA256(frm.Password) = EncryptedValidPassword Then
+                    If RenleTro.Utility.Security.EncryptStringHMACSHA256AsBase64(frm.Password, "xx") = EncryptedValidPassword Then
                         RtnVal = True
                     Else
                         MessageBox.Show("Invalid configuration password entered.", "Configuration Entry", MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -92,3 +92,18 @@ Namespace RenleTro.Utility
     End Class
 
 End Namespace
+
+Namespace RenleTro.Utility
+
+    Public NotInheritable Class Security
+        ''' <summary>
+        ''' HMAC-SHA256 of the text's UTF-8 bytes keyed with the key's UTF-8 bytes, as Base64.
+        ''' </summary>
+        Public Shared Function EncryptStringHMACSHA256AsBase64(Text As String, Key As String) As String
+            Using _Hmac As New HMACSHA256(Encoding.UTF8.GetBytes(Key))
+                Return Convert.ToBase64String(_Hmac.ComputeHash(Encoding.UTF8.GetBytes(If(Text, ""))))
+            End Using
+        End Function
+    End Class
+
+End Namespace
