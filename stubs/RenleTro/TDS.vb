@@ -243,26 +243,24 @@ Namespace RenleTro.RFID.EPCglobal.TDS
                 If Not UInt16.TryParse(_Hex.Substring(i * 4, 4), Globalization.NumberStyles.AllowHexSpecifier, Nothing, _Words(i)) Then Return False
             Next
             Dim _AFI As Byte = Functions.GetAFIFromPC(_PC)
-            For Each _Factory In NonEPCTagFactory.SubFactories()
-                If _Factory.IsValidAFI(_AFI) Then
-                    Try
-                        Encoding = _Factory.Create(_PC, _Words)
-                    Catch ex As Exception
-                        Encoding = Nothing
-                    End Try
-                    If Encoding IsNot Nothing Then Return True
-                End If
-            Next
-            Return False
+            Return TrySubFactories(Function(f) f.IsValidAFI(_AFI), Function(f) f.Create(_PC, _Words), Encoding)
         End Function
 
         Public Shared Function TryParseRawUri(Uri As String, ByRef Encoding As EPCEncoding) As Boolean
             Encoding = Nothing
             If String.IsNullOrEmpty(Uri) Then Return False
+            Return TrySubFactories(Function(f) f.IsValidTagEncoding(Uri), Function(f) f.ParseTagEncodingUri(Uri), Encoding)
+        End Function
+
+        ''' <summary>
+        ''' The tag of the first registered sub-factory that accepts the data and makes a tag of it.
+        ''' </summary>
+        Private Shared Function TrySubFactories(Accepts As Func(Of NonEPCTagSubFactory, Boolean),
+                                                Make As Func(Of NonEPCTagSubFactory, NonEPCTag), ByRef Encoding As EPCEncoding) As Boolean
             For Each _Factory In NonEPCTagFactory.SubFactories()
-                If _Factory.IsValidTagEncoding(Uri) Then
+                If Accepts(_Factory) Then
                     Try
-                        Encoding = _Factory.ParseTagEncodingUri(Uri)
+                        Encoding = Make(_Factory)
                     Catch ex As Exception
                         Encoding = Nothing
                     End Try
