@@ -580,8 +580,8 @@ Public Class frmMain
 
     ''' <summary>
     ''' The entered password goes through EncryptStringHMACSHA256AsBase64 with the key the
-    ''' Security page uses and is compared with the stored string. Cancelled is set only when the dialog does not return OK. Any exception returns
-    ''' False.
+    ''' Security page uses and is compared with the stored string. Cancelled is set only when the
+    ''' dialog does not return OK. Any exception returns False.
     ''' </summary>
     Protected Function CheckPasswordEntry(ByVal EncryptedValidPassword As String, Optional ByRef Cancelled As Boolean = False) As Boolean
         Dim RtnVal As Boolean = False
