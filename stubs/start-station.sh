@@ -2,7 +2,8 @@
 # Starts the label print station with its stand-ins on this machine: the Core stand-in
 # (stubs/CoreServer) and the printer stand-in (a netcat listener on 127.0.0.1:9100 that appends
 # every label it receives to stubs/printed-labels.txt), writes a settings file for this machine
-# when there is none (listener and printer at 127.0.0.1, access code 1234), and starts the
+# when there is none or it still names the default addresses, which are not on this machine
+# (listener and printer at 127.0.0.1, access code 1234), and starts the
 # program under Mono, on the caller's display or, without one, under xvfb-run.
 set -u
 cd "$(dirname "$0")/.."
@@ -16,7 +17,7 @@ printer=$!
 trap 'kill $core $printer 2>/dev/null' EXIT
 
 settings=/usr/share/RenroVo.Alderex.LabelPrint/appconfig.Josn
-if [ ! -f "$settings" ]; then
+if [ ! -f "$settings" ] || grep -qE '172\.16\.0\.5|192\.168\.10\.200' "$settings"; then
   mkdir -p "$(dirname "$settings")"
   # The access code 1234, stored as the Security page stores it (HMAC-SHA256 keyed "xx", Base64).
   code=$(printf %s 1234 | openssl dgst -sha256 -hmac xx -binary | base64)
