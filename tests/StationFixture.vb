@@ -76,7 +76,7 @@ Public Class StationFixture
 
     Public Shared Sub SendLabel(Port As Integer, Text As String)
         Using _Client As New TcpClient("127.0.0.1", Port)
-            Dim _Bytes = Text.Select(Function(c) CByte(AscW(c))).ToArray()
+            Dim _Bytes = Global.System.Text.Encoding.ASCII.GetBytes(Text)
             _Client.GetStream().Write(_Bytes, 0, _Bytes.Length)
         End Using
     End Sub
@@ -169,7 +169,7 @@ Public Class DialogDriver
     End Function
 
     ''' <summary>
-    ''' A step that notes a message box's text and closes it.
+    ''' A step that closes a message box (the driver has already noted its text).
     ''' </summary>
     Public Shared ReadOnly CloseMessage As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.OK
 
