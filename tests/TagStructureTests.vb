@@ -59,6 +59,7 @@ Public Class TagStructureTests
         Dim _Short As Alderex96 = Nothing
         Assert.True(Alderex96.TryParseTagEncodingURI("ALDEREX-96:0.1.2.03.04.5.1.AB12cd", _Short))
         Assert.True(_Full.Equals(_Short))
+        Assert.Equal(12US, Alderex96.ParseTagEncodingURI("urn:mellelio:tag:alderex-96:2.12.7.00.00.0.63.000000").Plant)
     End Sub
 
     <Theory>

@@ -17,7 +17,7 @@ Imports System.Text.RegularExpressions
     Public Const UriRegexPatternPrefix As String = "urn:mellelio:tag:alderex-96:"
 
     Const _0To3Pattern As String = "[0-3]"
-    Const _1To15Pattern As String = "([0[1-9]|[1[0-5])"
+    Const _1To15Pattern As String = "(0?[1-9]|1[0-5])"
     Const _1To7Pattern As String = "[1-7]"
     Const _0To23Pattern As String = "([0-1][0-9]|2[0-3])"
     Const _0To59Pattern As String = "([0-5][0-9])"
