@@ -19,8 +19,8 @@ Public Class TagStructureTests
     Public Sub T1_TagFromFields_GivesHexEncodingAndUri()
         Dim _Tag = SampleTag()
         Assert.Equal(SampleHex, _Tag.GetHexStringFull())
-        Assert.Equal("Pallet.030062.3.2.14.35.7.Pallet_Tube", _Tag.GetEncodingString())
-        Assert.Equal("urn:mellelio:tag:alderex-96:Pallet.030062.3.2.14.35.7.Pallet_Tube", _Tag.GetTagUriString())
+        Assert.Equal("2.3.2.14.35.7.1.030062", _Tag.GetEncodingString())
+        Assert.Equal("urn:mellelio:tag:alderex-96:2.3.2.14.35.7.1.030062", _Tag.GetTagUriString())
     End Sub
 
     <Fact>
@@ -60,6 +60,9 @@ Public Class TagStructureTests
         Assert.True(Alderex96.TryParseTagEncodingURI("ALDEREX-96:0.1.2.03.04.5.1.AB12cd", _Short))
         Assert.True(_Full.Equals(_Short))
         Assert.Equal(12US, Alderex96.ParseTagEncodingURI("urn:mellelio:tag:alderex-96:2.12.7.00.00.0.63.000000").Plant)
+        ' A tag's own URI parses back, single-digit hour and minute included.
+        Dim _Early As New Alderex96(Alderex96.FilterValues.Grouping, 3, 2, 4, 5, 7, Alderex96.Tag_Type.ForkTruck, "030062")
+        Assert.True(_Early.Equals(Alderex96.ParseTagEncodingURI(_Early.GetTagUriString())))
     End Sub
 
     <Theory>

@@ -3,11 +3,6 @@ Imports RenleTro.RFID.EPCglobal.TDS
 Partial Public Class Alderex96
 
     ''' <summary>
-    ''' Bits 47-0 hold the pallet id, eight bits a character.
-    ''' </summary>
-    Private Const PalletIDChars As Integer = 6
-
-    ''' <summary>
     ''' Builds a tag from its fields. Each field is set through its property, so every range check
     ''' applies. A pallet id shorter than six characters, such as a 5-character zip code, is
     ''' left-padded with "0".
@@ -23,7 +18,7 @@ Partial Public Class Alderex96
         Me.Minute = Minute
         Me.TenthMin = TenthMin
         Me.TagType = TagType
-        Me.PalletId = If(String.IsNullOrEmpty(PalletID), PalletID, PalletID.PadLeft(PalletIDChars, "0"c))
+        Me.PalletId = If(String.IsNullOrEmpty(PalletID), PalletID, PalletID.PadLeft(PalletIDLength, "0"c))
     End Sub
 
 End Class

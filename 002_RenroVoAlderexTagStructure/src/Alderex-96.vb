@@ -19,8 +19,8 @@ Imports System.Text.RegularExpressions
     Const _0To3Pattern As String = "[0-3]"
     Const _1To15Pattern As String = "(0?[1-9]|1[0-5])"
     Const _1To7Pattern As String = "[1-7]"
-    Const _0To23Pattern As String = "([0-1][0-9]|2[0-3])"
-    Const _0To59Pattern As String = "([0-5][0-9])"
+    Const _0To23Pattern As String = "([0-1]?[0-9]|2[0-3])"
+    Const _0To59Pattern As String = "([0-5]?[0-9])"
     Const _0To9Pattern As String = "([0-9])"
     Const _1To63Pattern2 As String = "([0[1-9]|[1-5][0-9]|6[0-3])"
     Const PalletIDPattern As String = "([0-9A-Za-z]{6})"
@@ -169,7 +169,7 @@ Imports System.Text.RegularExpressions
         End Set
     End Property
 
-    Public Const PalletIDLength As Byte = 12
+    Public Const PalletIDLength As Byte = 6
 
     ''' <summary>
     ''' These bounds match the literals 48 and 122 in DecodePalletID, which does not read these
@@ -191,21 +191,21 @@ Imports System.Text.RegularExpressions
     End Property
 
     ''' <summary>
-    ''' Field order here is PalletId first, then Plant through TagType. TagType formats by its enum
-    ''' name when it is defined, e.g. ForkTruck, and by number otherwise.
+    ''' Plant through TagType, then PalletId, in the order the URI patterns read them. TagType
+    ''' formats as its number, e.g. 62 for ForkTruck.
     ''' </summary>
     Public ReadOnly Property UniqueData As String
         Get
             'Create URI representation
-            Return String.Format("{6}.{0}.{1}.{2}.{3}.{4}.{5}", Plant.ToString, Station.ToString,
-                                 Hour.ToString, Minute.ToString, TenthMin.ToString, TagType.ToString, PalletId)
+            Return String.Format("{0}.{1}.{2}.{3}.{4}.{5}.{6}", Plant.ToString, Station.ToString,
+                                 Hour.ToString, Minute.ToString, TenthMin.ToString, CByte(TagType).ToString, PalletId)
         End Get
     End Property
 
     ' Override to AppendFilter, and exclude version (3) prefix
     Public Overrides Function GetEncodingString() As String
-        ' FilterValue formats as its member name, e.g. Pallet for 2, not as a digit.
-        Return String.Format("{0}.{1}", FilterValue, UniqueData)
+        ' FilterValue formats as its digit, e.g. 2 for Pallet.
+        Return String.Format("{0}.{1}", CByte(FilterValue), UniqueData)
     End Function
 
     Public Function GetDisplayString() As String
@@ -488,7 +488,7 @@ Imports System.Text.RegularExpressions
     End Sub
 
     ''' <summary>
-    ''' 12 Char Alphanumeric
+    ''' 6 Char Alphanumeric
     ''' Numerics 48 - 57 0 - 9
     ''' Uppercase Letters 65 - 90 A - Z
     ''' Lowercase Letters 97 - 122 (vs uri) a - z
@@ -534,7 +534,7 @@ Imports System.Text.RegularExpressions
 
     Protected Shared Function DecodePalletID(EncodedPalletId() As Byte) As String
         If (EncodedPalletId Is Nothing) Then Throw New EPCFieldInvalidException("Alderex-96", "PalletID", EncodedPalletId, "PalletID Was Not Specified")
-        If (EncodedPalletId.Length > 12) Then Throw New EPCFieldOutOfRangeException("Alderex-96", "PalletID", EncodedPalletId, 1, Alderex96.PalletIDLength)
+        If (EncodedPalletId.Length > PalletIDLength) Then Throw New EPCFieldOutOfRangeException("Alderex-96", "PalletID", EncodedPalletId, 1, Alderex96.PalletIDLength)
         Dim _PalletId As String = String.Empty
         Try
             For Each _Char In EncodedPalletId
