@@ -113,8 +113,9 @@ Public Class CoreTests
         For m As UInt16 = 1 To 3
             Assert.True(_Offline.LogObservation(Read(_Station, m)))
         Next
+        Assert.True(CoreFixture.WaitFor(Function() Not _Store.IsEmpty()))
+        ' A shipping read still queued at shutdown goes to the store as well.
         Assert.True(_Offline.LogObservation_Shipping(Read(_Station, 4)))
-        Assert.True(CoreFixture.WaitFor(Function() Not _Store.IsEmpty() AndAlso Not _Store.IsEmpty_Shipping()))
         _Offline.Shutdown()
         Threading.Thread.Sleep(500)
         Assert.Empty(ReadsAt(_Station))
@@ -333,6 +334,10 @@ Public Class CoreTests
         Assert.Null(_Bad.EPCData)
         Dim _Truck As New ForkTruck() With {.RFIDEPC = "bad"}
         Assert.Equal("bad", _Truck.TagAsString)
+        _Truck.TagEPCEncoding = _Obs.TagId
+        Assert.Equal(_Obs.EPCData, _Truck.RFIDEPC)
+        _Truck.RFIDEPC = ""
+        Assert.Null(_Truck.RFIDEPC)
     End Sub
 
     <Fact>

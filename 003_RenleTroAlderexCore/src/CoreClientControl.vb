@@ -624,14 +624,17 @@ Public Class CoreClientControl
 
                 _maxObs = 0
 
-                ' On shutdown, every read still in mObsQ is moved into mTagObservationStore before
-                ' the loop ends.
+                ' On shutdown, every read still in mObsQ and mObsQ_Shipping is moved into
+                ' mTagObservationStore before the loop ends.
                 If ShutdownEvent.WaitOne(10, False) Then
 
                     ThreadShutdown = True
 
                     If Not mObsQ.IsEmpty Then
                         FlushObservationQueue(mObsQ.Count)
+                    End If
+                    If Not mObsQ_Shipping.IsEmpty Then
+                        FlushObservationQueue_Shipping(mObsQ_Shipping.Count)
                     End If
 
                 Else
@@ -1124,15 +1127,17 @@ Public Class CoreClientControl
 
     ''' <summary>
     ''' Sends the station status. After a NotAuthorized reply it logs in and sends once more, and
-    ''' ignores the second reply. Any exception requests a restart.
+    ''' ignores the second reply, all under the lock on mcClient. Any exception requests a restart.
     ''' </summary>
     Private Sub SetStationStatus()
 
         Try
 
-            If Me.IsLoggedIn() AndAlso Me.mcClient.SetStationStatus(Me.mAuthToken, Me.mStationStatus).ErrCode = ErrorCode.NotAuthorized AndAlso Me.Login() Then
-                Me.mcClient.SetStationStatus(Me.mAuthToken, Me.mStationStatus)
-            End If
+            SyncLock Me.mcClient
+                If Me.IsLoggedIn() AndAlso Me.mcClient.SetStationStatus(Me.mAuthToken, Me.mStationStatus).ErrCode = ErrorCode.NotAuthorized AndAlso Me.Login() Then
+                    Me.mcClient.SetStationStatus(Me.mAuthToken, Me.mStationStatus)
+                End If
+            End SyncLock
 
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.High, "CoreClientControl.SetStationStatus()...caught")

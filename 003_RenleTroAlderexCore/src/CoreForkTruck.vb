@@ -102,6 +102,7 @@ Public Class ForkTruck
         _RFIDEPC = value
       Else
         mRFIDEPC = Nothing
+        _RFIDEPC = Nothing
         mTagEPCEncoding = Nothing
       End If
     End Set
@@ -181,6 +182,7 @@ Public Class ForkTruck
         mTagEPCEncoding = Nothing
         mRFIDEPC = Nothing
       End If
+      _RFIDEPC = mRFIDEPC
     End Set
   End Property
 
