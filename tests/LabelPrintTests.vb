@@ -56,7 +56,12 @@ Public Class LabelPrintTests
 
     <Fact>
     Public Sub L1_StartShowsStationListensAndLogs()
-        mForm = mStation.StartStation()
+        ' The listener port is taken for the first 3 s: the station binds it once it is free.
+        Dim _Busy As New TcpListener(IPAddress.Loopback, App.Configuration.ListenerPort)
+        _Busy.Start()
+        Using _Free As New Threading.Timer(Sub(s) _Busy.Stop(), Nothing, 3000, Threading.Timeout.Infinite)
+            mForm = mStation.StartStation()
+        End Using
         Assert.Equal("Test Station", mForm.lblStationName.Text)
         Using _Client As New TcpClient("127.0.0.1", App.Configuration.ListenerPort)
             Assert.True(_Client.Connected)
@@ -83,6 +88,21 @@ Public Class LabelPrintTests
         Dim _Tag = Alderex96.TryConvertTagHexToAlderex96(_Match.Groups(1).Value)
         Assert.Equal(New Object() {Alderex96.FilterValues.Grouping, 3US, 2US, Alderex96.Tag_Type.Pallet_Tube, "030062"},
                      New Object() {_Tag.FilterValue, _Tag.Plant, _Tag.Station, _Tag.TagType, _Tag.PalletId})
+    End Sub
+
+    <Fact>
+    Public Sub L2_LabelsArrivingTogetherPrintOnceEachInOrder()
+        mForm = mStation.StartStation()
+        Dim _Before = mStation.Printer.Received.Length
+        StationFixture.SendLabel(App.Configuration.ListenerPort, Label)
+        Threading.Thread.Sleep(1000)
+        StationFixture.SendLabel(App.Configuration.ListenerPort, Label.Replace("DestZip=30062", "DestZip=30071"))
+        Threading.Thread.Sleep(1000)
+        Assert.True(StationFixture.Pump(Function() Printed(2)))
+        StationFixture.Pump(Function() False, 2)
+        ' The pallet ids 030062 and 030071 end the serials, as ASCII hex.
+        Assert.Equal({"303330303632", "303330303731"},
+                     Regex.Matches(mStation.Printer.Received.Substring(_Before), "Serial Number: 3109 [0-9A-F]{12}([0-9A-F]{12})").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Sub
 
     <Fact>
@@ -235,6 +255,27 @@ Public Class LabelPrintTests
         For Each _Part In {"PrinterCtrl", "CoreControl"}
             Assert.Null(GetType(frmMain).GetField(_Part, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(mForm))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub L8_ExitDoesNotWaitForAPrinterThatNeverAnswers()
+        ' A printer whose accept queue is full: connecting to it hangs for minutes.
+        Dim _Hung As New TcpListener(IPAddress.Parse("127.0.0.5"), 9100)
+        _Hung.Start(1)
+        Dim _Fillers = Enumerable.Range(0, 4).Select(Function(i) New TcpClient()).ToList()
+        _Fillers.ForEach(Sub(c) c.BeginConnect("127.0.0.5", 9100, Nothing, Nothing))
+        Try
+            App.Configuration.PrinterIPAddress = "127.0.0.5"
+            mForm = New frmMain()
+            mForm.Show()
+            StationFixture.Pump(Function() False, 2)
+            Dim _Watch = Stopwatch.StartNew()
+            mForm.mnuExit.PerformClick()
+            Assert.True(_Watch.Elapsed.TotalSeconds < 20, _Watch.Elapsed.ToString())
+        Finally
+            _Hung.Stop()
+            _Fillers.ForEach(Sub(c) c.Close())
+        End Try
     End Sub
 
 End Class

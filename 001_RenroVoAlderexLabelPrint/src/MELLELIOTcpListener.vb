@@ -155,7 +155,9 @@ Public Class MELLELIOTcpListener
 						mWasConnected = False
 					End If
 					If connectElapsedTimer.ElapsedMilliseconds > m_AcceptTimeOut Then
-						connectElapsedTimer.Reset()
+						' A start that fails is tried again after ACCEPT_TIMEOUT_MS.
+						connectElapsedTimer.Restart()
+						m_AcceptTimeOut = ACCEPT_TIMEOUT_MS
 						StartTcpListener()
 					End If
 				Else
@@ -200,6 +202,7 @@ Public Class MELLELIOTcpListener
 			Thread.Sleep(ThreadSleep)
 			If _TCPListener.Server.IsBound Then
 				RaiseEvent ConnectionStatusChanged(True)
+				mWasConnected = True
 			End If
 		Catch ex As Exception
 			AppLogger.LogMsg(LogLevel.Error, "Error starting tcp listener.", ex.Message + vbNewLine + ex.ToString)
@@ -247,17 +250,20 @@ Public Class MELLELIOTcpListener
 		Dim s As String = String.Empty
 		Dim m_Done As Boolean = True
 
-		Do While m_Done
-			result = l_NetworkStream.Read(bytes, 0, bytes.Length)
-			s &= Encoding.ASCII.GetString(bytes).Substring(0, result)
-			If (result = 0) Then
-				m_Done = False
-			End If
-		Loop
-		Application.DoEvents()
+		Try
+			Do While m_Done
+				result = l_NetworkStream.Read(bytes, 0, bytes.Length)
+				s &= Encoding.ASCII.GetString(bytes).Substring(0, result)
+				If (result = 0) Then
+					m_Done = False
+				End If
+			Loop
+			Application.DoEvents()
 
-		'Done now we close the connection and get back to waiting for another connection
-		_TCPClient.Close()
+		Finally
+			'Done now we close the connection (also after a failed read) and get back to waiting for another connection
+			_TCPClient.Close()
+		End Try
 
 		RaiseEvent LabelReceived(Me, s)
 	End Sub

@@ -118,11 +118,11 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Setting Enabled to True on a running timer does not restart it, so a second message can be
-    ''' cleared early by the first countdown.
+    ''' The timer is stopped and started again, so each message stays for the full time-out.
     ''' </summary>
     Private Sub DisplayMessage(ByVal msg As String)
         lblMessage.Text = msg
+        tmrClearMsg.Enabled = False
         tmrClearMsg.Enabled = True
         Application.DoEvents()
     End Sub
@@ -146,6 +146,7 @@ Public Class frmMain
     End Sub
 
     Private Sub ShutdownSocketListener()
+        If TCP_Listener Is Nothing Then Return
         RemoveHandler TCP_Listener.ConnectionStatusChanged, AddressOf Listener_ConnectionStatusChanged
         RemoveHandler TCP_Listener.LabelReceived, AddressOf Listener_OnLabelReceived
         TCP_Listener.Shutdown()
@@ -177,9 +178,9 @@ Public Class frmMain
     Private Sub Listener_OnLabelReceived(sender As Object, LabelText As String)
         Try
             If Me.InvokeRequired Then
-                ' The label is handled on the UI thread, so labels are processed one at a time in
-                ' arrival order.
-                Me.BeginInvoke(New MELLELIOTcpListener.LabelReceivedDelegate(AddressOf Listener_OnLabelReceived), New Object() {sender, LabelText})
+                ' The label is handled on the UI thread, and the listener waits for it, so labels are
+                ' processed one at a time in arrival order.
+                Me.Invoke(New MELLELIOTcpListener.LabelReceivedDelegate(AddressOf Listener_OnLabelReceived), New Object() {sender, LabelText})
                 Exit Sub
             End If
 
@@ -306,10 +307,10 @@ Public Class frmMain
             If PrinterCtrl IsNot Nothing Then
                 PrinterCtrl.ShutdownWithWait(2000)
             End If
-            ' Repeats until WaitForShutdown reports completion, sleeping 500 ms between attempts.
-            While PrinterCtrl IsNot Nothing AndAlso Not PrinterCtrl.WaitForShutdown(2500)
+            ' Waits once more, then sleeps 500 ms if WaitForShutdown did not report completion.
+            If PrinterCtrl IsNot Nothing AndAlso Not PrinterCtrl.WaitForShutdown(2500) Then
                 System.Threading.Thread.Sleep(500)
-            End While
+            End If
             ' Forces a stop if the controller still reports running after the waits.
             If PrinterCtrl IsNot Nothing AndAlso PrinterCtrl.IsRunning Then
                 PrinterCtrl.Shutdown()
@@ -428,12 +429,14 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Any existing core connection is shut down before a replacement starts, with 500 ms between
-    ''' the two.
+    ''' Any existing core connection loses its handlers and is shut down before a replacement
+    ''' starts, with 500 ms between the two.
     ''' </summary>
     Private Sub RegisterPrinter(ByVal pPrinterInfo As String)
         Try
             If CoreControl IsNot Nothing Then
+                RemoveHandler CoreControl.ConnectionStatusChanged, AddressOf CoreControl_OnConnectionStatusChanged
+                RemoveHandler CoreControl.AuthenticationChanged, AddressOf CoreControl_OnAuthenticationChanged
                 CoreControl.Shutdown()
                 System.Threading.Thread.Sleep(500)
                 CoreControl = Nothing
@@ -564,9 +567,9 @@ Public Class frmMain
                 lblStationName.Text = App.Configuration.StationCode
                 Application.DoEvents()
 
-            Else
-                ' Shown whenever the check returns False, including after Cancel and after the
-                ' warning CheckPasswordEntry already displayed.
+            ElseIf Not Cancelled Then
+                ' Shown whenever the check returns False without a Cancel, also after the warning
+                ' CheckPasswordEntry already displayed.
                 BigMessageBox.Show("Invalid configuration accesss code.", Nothing, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, 0)
             End If
 
