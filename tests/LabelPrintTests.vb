@@ -94,11 +94,12 @@ Public Class LabelPrintTests
     Public Sub L2_LabelsArrivingTogetherPrintOnceEachInOrder()
         mForm = mStation.StartStation()
         Dim _Before = mStation.Printer.Received.Length
+        Dim _Count = Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label)
         Threading.Thread.Sleep(1000)
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label.Replace("DestZip=30062", "DestZip=30071"))
         Threading.Thread.Sleep(1000)
-        Assert.True(StationFixture.Pump(Function() Printed(2)))
+        Assert.True(StationFixture.Pump(Function() Printed(_Count + 2)))
         StationFixture.Pump(Function() False, 2)
         ' The pallet ids 030062 and 030071 end the serials, as ASCII hex.
         Assert.Equal({"303330303632", "303330303731"},
