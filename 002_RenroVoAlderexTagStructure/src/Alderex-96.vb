@@ -172,8 +172,7 @@ Imports System.Text.RegularExpressions
     Public Const PalletIDLength As Byte = 6
 
     ''' <summary>
-    ''' These bounds match the literals 48 and 122 in DecodePalletID, which does not read these
-    ''' constants, so change both together.
+    ''' The lowest and highest byte DecodePalletID keeps.
     ''' </summary>
     Public Const MinChar As Byte = 48
     Public Const MaxChar As Byte = 122
@@ -534,13 +533,13 @@ Imports System.Text.RegularExpressions
 
     Protected Shared Function DecodePalletID(EncodedPalletId() As Byte) As String
         If (EncodedPalletId Is Nothing) Then Throw New EPCFieldInvalidException("Alderex-96", "PalletID", EncodedPalletId, "PalletID Was Not Specified")
-        If (EncodedPalletId.Length > PalletIDLength) Then Throw New EPCFieldOutOfRangeException("Alderex-96", "PalletID", EncodedPalletId, 1, Alderex96.PalletIDLength)
+        If (EncodedPalletId.Length > PalletIDLength) Then Throw New EPCFieldOutOfRangeException("Alderex-96", "PalletID", EncodedPalletId, 1, PalletIDLength)
         Dim _PalletId As String = String.Empty
         Try
             For Each _Char In EncodedPalletId
-                ' Bytes outside 48-122 are dropped instead of rejected, so zero padding adds no
-                ' character; the regex below then decides validity.
-                If _Char >= 48 AndAlso _Char <= 122 Then
+                ' Bytes outside MinChar-MaxChar are dropped instead of rejected, so zero padding adds
+                ' no character; the regex below then decides validity.
+                If _Char >= MinChar AndAlso _Char <= MaxChar Then
                     _PalletId = _PalletId + ChrW(_Char)
                 End If
             Next
