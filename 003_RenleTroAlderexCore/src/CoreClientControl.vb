@@ -83,7 +83,7 @@ Public Class CoreClientControl
     ''' Returns ArcString's UTF-8 bytes as Base64; for example "AB" gives "QUI=". If encoding
     ''' throws, it logs and returns Nothing.
     ''' </summary>
-    Private Function GZip(ByVal ArcString As String) As String
+    Private Function EncodeBase64(ByVal ArcString As String) As String
         Dim f_return As String = Nothing
 
         Try
@@ -92,7 +92,7 @@ Public Class CoreClientControl
             f_return = Convert.ToBase64String(l_stringBytes)
 
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.High, "CoreClient.GZip(ArcString: {0})...EXCEPTION...caught: {1}", ArcString, ex.Message)
+            AppLogger.LogMsg(LogLevel.High, "CoreClient.EncodeBase64(ArcString: {0})...EXCEPTION...caught: {1}", ArcString, ex.Message)
         End Try
 
         Return f_return
@@ -134,7 +134,7 @@ Public Class CoreClientControl
 
             mSerialNumber = SerialNumber
             'Called to encode it as a base64 string
-            mActivationKey = GZip(mSerialNumber)
+            mActivationKey = EncodeBase64(mSerialNumber)
 
             mEndPointName = EndPointName
 
@@ -167,7 +167,7 @@ Public Class CoreClientControl
 
         mEndPointName = EndPointName
         mRemoteUri = RemoteUri
-        mActivationKey = GZip(SerialNumber)
+        mActivationKey = EncodeBase64(SerialNumber)
 
         mRestartEvent.Set()
 

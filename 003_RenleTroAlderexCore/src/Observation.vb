@@ -17,7 +17,7 @@ Public Class Observation
     ' Holds the value of this tag as a string.
     Protected mEPCData As String
     ' Create a holder for the full electronic product code on this tag
-    Protected mTagId As RenleTro.RFID.EPCglobal.TDS.EPCEncoding
+    Protected mTagId As EPCEncoding
     Protected mDfltDate As New Date(1901, 1, 1)
 #End Region 'Private Fields
 
@@ -305,13 +305,13 @@ Public Class Observation
     ''' </summary>
     Public Shared Function TagTypeToString(ByVal TagType As Alderex96.Tag_Type) As Object
         Select Case TagType
-            Case RenroVo.Alderex.TagStructure.Alderex96.Tag_Type.gsin
+            Case Alderex96.Tag_Type.gsin
                 Return "GSIN"
-            Case RenroVo.Alderex.TagStructure.Alderex96.Tag_Type.msin
+            Case Alderex96.Tag_Type.msin
                 Return "MSIN"
-            Case RenroVo.Alderex.TagStructure.Alderex96.Tag_Type.gsrn
+            Case Alderex96.Tag_Type.gsrn
                 Return "GSRN"
-            Case RenroVo.Alderex.TagStructure.Alderex96.Tag_Type.gsin_mc_raw_tid
+            Case Alderex96.Tag_Type.gsin_mc_raw_tid
                 Return "HISTORICL"
             Case Else
                 Return "HISTORICL"
