@@ -248,14 +248,14 @@ Public Class MELLELIOTcpListener
 		Dim result As Integer = 0
 
 		Dim s As String = String.Empty
-		Dim m_Done As Boolean = True
+		Dim m_Reading As Boolean = True
 
 		Try
-			Do While m_Done
+			Do While m_Reading
 				result = l_NetworkStream.Read(bytes, 0, bytes.Length)
 				s &= Encoding.ASCII.GetString(bytes).Substring(0, result)
 				If (result = 0) Then
-					m_Done = False
+					m_Reading = False
 				End If
 			Loop
 			Application.DoEvents()

@@ -216,7 +216,7 @@ Public Class frmMain
             ' Only text longer than 50 characters that contains "DestZip" is rewritten and
             ' printed. Anything else is just logged by length. A Nothing label throws on Length
             ' and is logged by the Catch.
-            Dim GALSANOR_FixedHistroy As String
+            Dim GALSANOR_FixedHistory As String
 
             'Get the Zip code out of the Label to send to printer
             If GALSANOR_RcvHistory_LastLabel.Length > 50 And GALSANOR_RcvHistory_LastLabel.Contains("DestZip") Then
@@ -242,28 +242,28 @@ Public Class frmMain
                 ' Seconds are integer-divided by 10, so 47 s gives 4 (range 0 to 5). Two labels
                 ' for the same zip within one 10-second window at this station get the same
                 ' serial.
-                Alderex = New RenroVo.Alderex.TagStructure.Alderex96(RenroVo.Alderex.TagStructure.Alderex96.FilterValues.Shipping_Case, App.Configuration.PlantValue, App.Configuration.StationValue, AllowPrintTime.Hour, AllowPrintTime.Minute, (AllowPrintTime.Second) \ 10, App.Configuration.TagType, GALSANOR_DestZip)
+                Alderex = New Alderex96(Alderex96.FilterValues.Shipping_Case, App.Configuration.PlantValue, App.Configuration.StationValue, AllowPrintTime.Hour, AllowPrintTime.Minute, AllowPrintTime.Second \ 10, App.Configuration.TagType, GALSANOR_DestZip)
 
-                Dim X As String = "Serial Number: {0}"
+                Dim SerialFormat As String = "Serial Number: {0}"
 
-                Dim y As String = Alderex.GetHexStringFull
+                Dim SerialHex As String = Alderex.GetHexStringFull
 
                 ' Removes every occurrence of "0xC080" in the hex string, not only a leading one.
-                y = y.Replace("0xC080", "")
+                SerialHex = SerialHex.Replace("0xC080", "")
 
-                Dim Z As String = String.Format(X, y)
+                Dim SerialText As String = String.Format(SerialFormat, SerialHex)
 
 
                 ' The "Serial Number: ..." text goes into the trimmed label, and that rewritten
                 ' text is what reaches the printer.
-                GALSANOR_FixedHistroy = GALSANOR_BafAltered.Substring(0, GALSANOR_ChangeConsignBlock) & Z & GALSANOR_BafAltered.Substring(GALSANOR_ChangeConsignBlock)
+                GALSANOR_FixedHistory = GALSANOR_BafAltered.Substring(0, GALSANOR_ChangeConsignBlock) & SerialText & GALSANOR_BafAltered.Substring(GALSANOR_ChangeConsignBlock)
 
-                PrinterLabel.BuildLabelFormatTEST(y, GALSANOR_DestZip)
+                PrinterLabel.BuildLabelFormatTEST(SerialHex, GALSANOR_DestZip)
 
                 DisplayMessage("Barcode or Printing? " & GALSANOR_DestZip)
                 Application.DoEvents()
 
-                PrinterCtrl.SendLabelFormat(GALSANOR_FixedHistroy)
+                PrinterCtrl.SendLabelFormat(GALSANOR_FixedHistory)
 
             Else
                 AppLogger.LogMsg(LogLevel.Info, "History file has {0} records.", GALSANOR_RcvHistory_LastLabel.Length.ToString)

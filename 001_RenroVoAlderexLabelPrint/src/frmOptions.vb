@@ -70,10 +70,10 @@ Public Class frmOptions
         txtNewPassword1.Text = Nothing
         txtNewPassword2.Text = Nothing
       Else
-        BigMessageBox.Show("New passwords must match.", "Security", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+        BigMessageBox.Show("New passwords must match.", "Security", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, 0)
       End If
     Else
-      BigMessageBox.Show("Current password is wrong. Please re-enter the value.", "Security", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+      BigMessageBox.Show("Current password is wrong. Please re-enter the value.", "Security", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, 0)
     End If
 
   End Sub
@@ -105,18 +105,18 @@ Public Class frmOptions
   Private Sub DisplayConfiguration()
     ' NumericUpDown.Value throws when a stored value lies outside the designer range. The ranges
     ' are: time out 2-20, port 256-65535, plant 1-15, station 1-7, tag type 1-63.
-    nudMsgTimeOut.Value = CDec(App.Configuration.MessageTimeOut_Seconds)
+    nudMsgTimeOut.Value = App.Configuration.MessageTimeOut_Seconds
     ' Must run after mValidator is created in OnLoad. ValidateSettings can only check controls
     ' registered here.
-    mValidator.AddNotBlank(CType(txtCoreEndPointName, Control), App.Configuration.CoreEndPointName)
-    mValidator.AddIPAddress(CType(txtListenerIPAddr, Control), App.Configuration.ListenerIPAddress)
-    mValidator.AddIPAddress(CType(txtPrinterIPAddr, Control), App.Configuration.PrinterIPAddress)
+    mValidator.AddNotBlank(txtCoreEndPointName, App.Configuration.CoreEndPointName)
+    mValidator.AddIPAddress(txtListenerIPAddr, App.Configuration.ListenerIPAddress)
+    mValidator.AddIPAddress(txtPrinterIPAddr, App.Configuration.PrinterIPAddress)
     cbEnableVerboseLogging.Checked = App.Configuration.VerboseLoggingEnabled
-    nudPort.Value = CDec(App.Configuration.ListenerPort)
+    nudPort.Value = App.Configuration.ListenerPort
 
-    nudPlant.Value = CDec(App.Configuration.PlantValue)
-    nudStation.Value = CDec(App.Configuration.StationValue)
-    nudTagType.Value = CDec(App.Configuration.TagType)
+    nudPlant.Value = App.Configuration.PlantValue
+    nudStation.Value = App.Configuration.StationValue
+    nudTagType.Value = App.Configuration.TagType
     txtStationName.Text = App.Configuration.StationCode
 
 
@@ -132,18 +132,18 @@ Public Class frmOptions
     Dim retval As Boolean = False
 
     ' The checks run in order and only the first failure is reported.
-    If Not mValidator.IsControlValid(CType(txtCoreEndPointName, Control)) Then
-      BigMessageBox.Show("RenroVo Core End Point Name cannot be blank", "Invalid Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+    If Not mValidator.IsControlValid(txtCoreEndPointName) Then
+      BigMessageBox.Show("RenroVo Core End Point Name cannot be blank", "Invalid Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
 
       tbcPanels.SelectedTab = tbcPanels.TabPages("tabComponets")
       txtCoreEndPointName.Select()
-    ElseIf Not mValidator.IsControlValid(CType(txtPrinterIPAddr, Control)) Then
-      BigMessageBox.Show("Please fully specify the Printer IP Address", "Invalid Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+    ElseIf Not mValidator.IsControlValid(txtPrinterIPAddr) Then
+      BigMessageBox.Show("Please fully specify the Printer IP Address", "Invalid Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
 
       tbcPanels.SelectedTab = tbcPanels.TabPages("tabComponets")
       txtPrinterIPAddr.Select()
-    ElseIf Not mValidator.IsControlValid(CType(txtListenerIPAddr, Control)) Then
-      BigMessageBox.Show("Please fully specify the Listener IP Address", "Invalid Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+    ElseIf Not mValidator.IsControlValid(txtListenerIPAddr) Then
+      BigMessageBox.Show("Please fully specify the Listener IP Address", "Invalid Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
 
       tbcPanels.SelectedTab = tbcPanels.TabPages("tabComponets")
       txtListenerIPAddr.Select()
@@ -180,7 +180,7 @@ Public Class frmOptions
       ' rethrown.
       AppLogger.LogMsg(LogLevel.ERR, "Error storing configuration: {0}", ex.Message & vbCrLf & ex.ToString())
       BigMessageBox.Show("Error storing configuration data: " & ex.Message,
-             "Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+             "Error", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
 
     End Try
   End Sub ' StoreConfiguration
@@ -295,9 +295,9 @@ Public Class frmOptions
   ''' <summary>
   ''' Drop the seconds from a time span for display purposes
   ''' </summary>
-  Private Shared Function RoundToNearestTenMinutes(ByVal TimeSpan As System.TimeSpan) As System.TimeSpan
+  Private Shared Function DropSeconds(ByVal TimeSpan As System.TimeSpan) As System.TimeSpan
     Return New System.TimeSpan(TimeSpan.Hours, TimeSpan.Minutes, 0)
-  End Function ' RoundToNearestTenMinutes
+  End Function ' DropSeconds
 
   Private Sub oskbOptions_Load(sender As Object, e As EventArgs) Handles oskbOptions.Load
     ' Places the keyboard just below the form's bottom-left corner.
