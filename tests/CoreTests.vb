@@ -53,7 +53,7 @@ Public Class CoreTests
     End Function
 
     <Fact>
-    Public Sub C1_StartLogsInSubscribesAndSendsStatus()
+    Public Sub StartLogsInSubscribesAndSendsStatus()
         Dim _Serial = NewSerial()
         Dim _Control As New CoreClientControl("netTcp_CoreMain", _Serial)
         mControls.Add(_Control)
@@ -72,7 +72,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C1_RefusedKeyIsNotRetriedAtOnce()
+    Public Sub RefusedKeyIsNotRetriedAtOnce()
         Dim _Control = StartControl("netTcp_CoreMain", "")
         Dim _Connected As Boolean = False
         AddHandler _Control.ConnectionStatusChanged, Sub(s, IsConnected) _Connected = _Connected OrElse IsConnected
@@ -83,7 +83,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C1_FailedLoginIsRetriedAndRestartSwitchesAddressAndSerial()
+    Public Sub FailedLoginIsRetriedAndRestartSwitchesAddressAndSerial()
         Dim _Control = StartControl("netTcp_Nowhere", NewSerial())
         Assert.True(CoreFixture.WaitFor(Function() _Control.LastErrorCode = ErrorCode.NoResponse))
         Assert.False(_Control.IsConnected)
@@ -94,7 +94,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C2_ObservationsAreSentWhileConnected()
+    Public Sub ObservationsAreSentWhileConnected()
         Dim _Station = NewSerial()
         Dim _Control = Connected()
         Assert.True(_Control.LogObservation(Read(_Station)))
@@ -106,7 +106,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C2_ReadsLoggedOfflineAreStoredAndSentInOrderAfterARestart()
+    Public Sub ReadsLoggedOfflineAreStoredAndSentInOrderAfterARestart()
         Dim _Station = NewSerial()
         Dim _Offline = StartControl("netTcp_Nowhere", NewSerial())
         Dim _Store As New TagObservationStore(IO.Path.Combine(CoreClientControl.GetCommonAppDataPath(), "db"))
@@ -127,7 +127,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C2_StoreKeepsReadsInOrderAcrossInstances()
+    Public Sub StoreKeepsReadsInOrderAcrossInstances()
         Dim _Folder = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Dim _Store As New TagObservationStore(_Folder)
         _Store.EnqueueObservationToDatabaseQueue(Read("A", 1))
@@ -150,7 +150,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C3_ShippingRecords()
+    Public Sub ShippingRecords()
         Dim _Control = Connected()
         Dim _Door = NewSerial()
         Dim _Reply As CoreResponse = Nothing
@@ -176,7 +176,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C4_ForkTrucks()
+    Public Sub ForkTrucks()
         Dim _Control = Connected()
         Dim _Id = NewSerial(), _Bare = NewSerial()
         Dim _Epc = Read("x").EPCData
@@ -206,7 +206,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C5_VersionAndStationStatus()
+    Public Sub VersionAndStationStatus()
         Dim _Serial = NewSerial()
         Dim _Control = Connected(_Serial)
         Assert.StartsWith("Core stand-in", _Control.GetVersion())
@@ -217,7 +217,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C5_EveryCallAnswersNotConnectedWhileNotConnected()
+    Public Sub EveryCallAnswersNotConnectedWhileNotConnected()
         Dim _Control As New CoreClientControl("netTcp_CoreMain", NewSerial())
         Assert.Equal("NOT CONNECTED", _Control.GetVersion())
         Dim _Reply As CoreResponse = Nothing
@@ -247,7 +247,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C5_NotAuthorizedLogsInAgainAndRetries()
+    Public Sub NotAuthorizedLogsInAgainAndRetries()
         Dim _Control = Connected()
         mFixture.Service.ExpireTokens()
         Dim _Reply As CoreResponse = Nothing
@@ -258,7 +258,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C6_NoticesRaiseTheHandlersEvents()
+    Public Sub NoticesRaiseTheHandlersEvents()
         Dim _Station = NewSerial()
         Dim _Reads As New Concurrent.ConcurrentQueue(Of String), _Changes As New Concurrent.ConcurrentQueue(Of String)
         Dim _OnRead As RFIDTagReadDelegate = Sub(Info) If Info.StationName = _Station Then _Reads.Enqueue(Info.EPCData)
@@ -280,7 +280,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C7_AntennaMasterAndStationActivity()
+    Public Sub AntennaMasterAndStationActivity()
         Dim _Station = NewSerial()
         Dim _Client As New CoreClient(New InstanceContext(New CoreCallbackHandler()), "netTcp_CoreMain")
         Try
@@ -298,7 +298,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C8_ObservationAndTagTypeCodesRoundTrip()
+    Public Sub ObservationAndTagTypeCodesRoundTrip()
         Dim _Obs As New Observation()
         For Each _Type As Observation.ObservationType In [Enum].GetValues(GetType(Observation.ObservationType))
             _Obs.SetObsType(Observation.ObservationTypeToString(_Type))
@@ -321,7 +321,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C8_EpcTextIsParsedIntoTagIdAndTagAsString()
+    Public Sub EpcTextIsParsedIntoTagIdAndTagAsString()
         Dim _Obs = Read("S1", 5)
         Assert.IsType(Of Alderex96)(_Obs.TagId)
         Assert.Equal(_Obs.TagId.GetTagUriString(), _Obs.TagAsString)
@@ -341,7 +341,7 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub C8_CloneToStringAndCompare()
+    Public Sub CloneToStringAndCompare()
         Dim _Obs = Read("S1")
         _Obs.RecordId = 42
         _Obs.Antenna = 3

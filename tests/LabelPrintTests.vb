@@ -55,7 +55,7 @@ Public Class LabelPrintTests
     End Function
 
     <Fact>
-    Public Sub L1_StartShowsStationListensAndLogs()
+    Public Sub StartShowsStationListensAndLogs()
         ' The listener port is taken for the first 3 s: the station binds it once it is free.
         Dim _Busy As New TcpListener(IPAddress.Loopback, App.Configuration.ListenerPort)
         _Busy.Start()
@@ -72,7 +72,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L2_LabelIsStampedWithASerialAndPrinted()
+    Public Sub LabelIsStampedWithASerialAndPrinted()
         mForm = mStation.StartStation()
         Dim _Before = mStation.Printer.Received.Length
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label)
@@ -91,7 +91,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L2_LabelsArrivingTogetherPrintOnceEachInOrder()
+    Public Sub LabelsArrivingTogetherPrintOnceEachInOrder()
         mForm = mStation.StartStation()
         Dim _Before = mStation.Printer.Received.Length
         Dim _Count = Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
@@ -107,7 +107,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L2_OtherTextIsOnlyLogged()
+    Public Sub OtherTextIsOnlyLogged()
         mForm = mStation.StartStation()
         Dim _Before = mStation.Printer.Received
         StationFixture.SendLabel(App.Configuration.ListenerPort, "Consignee: nothing to print here, but over fifty chars")
@@ -120,7 +120,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L3_ReprintSendsTheLastLabelAgain()
+    Public Sub ReprintSendsTheLastLabelAgain()
         mForm = mStation.StartStation()
         mForm.btnReprint.PerformClick()
         Dim _Before = Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
@@ -132,7 +132,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L4_StatusFollowsThePrinter()
+    Public Sub StatusFollowsThePrinter()
         App.Configuration.PrinterIPAddress = "127.0.0.3"
         mForm = New frmMain()
         mForm.Show()
@@ -148,7 +148,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L5_StationRegistersWithCoreUnderThePrintersKey()
+    Public Sub StationRegistersWithCoreUnderThePrintersKey()
         mForm = mStation.StartStation()
         Assert.True(StationFixture.Pump(Function() mForm.lblCoreStatus.Text = "Connected"), mForm.lblCoreStatus.Text)
         Dim _Key = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(App.Configuration.PrinterSerialNbr & " " & App.Configuration.PrinterMAC_Addr))
@@ -156,14 +156,14 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L6_WrongAccessCodeIsRefused()
+    Public Sub WrongAccessCodeIsRefused()
         mForm = mStation.StartStation()
         Dim _Driver = OpenOptions("9999", DialogDriver.CloseMessage, DialogDriver.CloseMessage)
         Assert.Equal({"Configuration Entry", "Invalid configuration password entered.", "Invalid configuration accesss code."}, _Driver.Dialogs)
     End Sub
 
     <Fact>
-    Public Sub L6_OptionsShowAndSaveTheSettings()
+    Public Sub OptionsShowAndSaveTheSettings()
         mForm = mStation.StartStation()
         Dim _Shown As New List(Of String)
         Using _NewPrinter As New PrinterStandIn(IPAddress.Parse("127.0.0.4"))
@@ -185,7 +185,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L6_OptionsRefuseBlankEndPointAndBadAddresses()
+    Public Sub OptionsRefuseBlankEndPointAndBadAddresses()
         mForm = mStation.StartStation()
         Dim _SetAndOK = Function(Change As Action(Of frmOptions)) As Action(Of Form)
                             Return Sub(f)
@@ -209,7 +209,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L7_AccessCodeChangeIsCheckedSavedAndUsed()
+    Public Sub AccessCodeChangeIsCheckedSavedAndUsed()
         mForm = mStation.StartStation()
         Dim _Saved As String = Nothing
         Dim _Security = Function(Current As String, New1 As String, New2 As String) As Action(Of Form)
@@ -240,7 +240,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L8_ExitClosesAndStopsEverything()
+    Public Sub ExitClosesAndStopsEverything()
         mForm = mStation.StartStation()
         mForm.mnuExit.PerformClick()
         Assert.True(mForm.IsDisposed OrElse Not mForm.Visible)
@@ -259,7 +259,7 @@ Public Class LabelPrintTests
     End Sub
 
     <Fact>
-    Public Sub L8_ExitDoesNotWaitForAPrinterThatNeverAnswers()
+    Public Sub ExitDoesNotWaitForAPrinterThatNeverAnswers()
         ' A printer whose accept queue is full: connecting to it hangs for minutes.
         Dim _Hung As New TcpListener(IPAddress.Parse("127.0.0.5"), 9100)
         _Hung.Start(1)

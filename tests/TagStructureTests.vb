@@ -16,7 +16,7 @@ Public Class TagStructureTests
     End Function
 
     <Fact>
-    Public Sub T1_TagFromFields_GivesHexEncodingAndUri()
+    Public Sub TagFromFields_GivesHexEncodingAndUri()
         Dim _Tag = SampleTag()
         Assert.Equal(SampleHex, _Tag.GetHexStringFull())
         Assert.Equal("2.3.2.14.35.7.1.030062", _Tag.GetEncodingString())
@@ -24,7 +24,7 @@ Public Class TagStructureTests
     End Sub
 
     <Fact>
-    Public Sub T1_EachFieldIsRangeChecked()
+    Public Sub EachFieldIsRangeChecked()
         Dim _Make = Sub(Plant As UInt16, Station As UInt16, Hour As UInt16, Minute As UInt16, Tenth As UInt16, TagType As Alderex96.Tag_Type)
                         Dim _Tag As New Alderex96(Alderex96.FilterValues.Pallet, Plant, Station, Hour, Minute, Tenth, TagType, "AB12cd")
                     End Sub
@@ -40,7 +40,7 @@ Public Class TagStructureTests
     End Sub
 
     <Fact>
-    Public Sub T1_PalletIdIsPaddedOrRefused()
+    Public Sub PalletIdIsPaddedOrRefused()
         Assert.Equal("012345", New Alderex96(Alderex96.FilterValues.Grouping, 1, 1, 0, 0, 0, Alderex96.Tag_Type.Pallet, "12345").PalletId)
         Assert.Throws(Of EPCFieldOutOfRangeException)(
             Function() New Alderex96(Alderex96.FilterValues.Grouping, 1, 1, 0, 0, 0, Alderex96.Tag_Type.Pallet, "1234567"))
@@ -51,7 +51,7 @@ Public Class TagStructureTests
     End Sub
 
     <Fact>
-    Public Sub T2_ParsesFullAndShortUri()
+    Public Sub ParsesFullAndShortUri()
         Dim _Full = Alderex96.ParseTagEncodingURI("urn:mellelio:tag:alderex-96:0.1.2.03.04.5.1.AB12cd")
         Assert.Equal(Alderex96.FilterValues.SingleItem, _Full.FilterValue)
         Assert.Equal(New Object() {1US, 2US, 3US, 4US, 5US, Alderex96.Tag_Type.Pallet_Tube, "AB12cd"},
@@ -72,14 +72,14 @@ Public Class TagStructureTests
     <InlineData("urn:mellelio:tag:alderex-96:0.1.2.03.04.5.1.AB12cd.9")>
     <InlineData("")>
     <InlineData(Nothing)>
-    Public Sub T2_TryParseTagEncodingUri_FalseOnBadText(Uri As String)
+    Public Sub TryParseTagEncodingUri_FalseOnBadText(Uri As String)
         Dim _Tag As Alderex96 = SampleTag()
         Assert.False(Alderex96.TryParseTagEncodingURI(Uri, _Tag))
         Assert.Null(_Tag)
     End Sub
 
     <Fact>
-    Public Sub T3_DataHexAndUriGoThroughTheFactory()
+    Public Sub DataHexAndUriGoThroughTheFactory()
         Dim _Expected = SampleTag()
         Dim _Words As UInt16() = {&H310AUS, &H0US, &H34EUS, &H8DC1US, &H3033US, &H3030US, &H3632US}
         Assert.True(_Expected.Equals(Alderex96.TryConvertTagDataToAlderex96(_Words)))
@@ -92,7 +92,7 @@ Public Class TagStructureTests
     End Sub
 
     <Fact>
-    Public Sub T3_WrongLengthsOrInvalidDataGiveNothing()
+    Public Sub WrongLengthsOrInvalidDataGiveNothing()
         Assert.Null(Alderex96.TryConvertTagDataToAlderex96(New UInt16() {&H34EUS, &H8DC1US, &H3033US, &H3030US, &H3632US, 0US}))
         Assert.Null(Alderex96.TryConvertTagDataToAlderex96(Nothing))
         Assert.Null(Alderex96.TryConvertTagDataToAlderex96(&H310AUS, New UInt16() {0US, &H34EUS, &H8DC1US}))
@@ -107,7 +107,7 @@ Public Class TagStructureTests
     End Sub
 
     <Fact>
-    Public Sub T4_IsValidCompareToAndEquals()
+    Public Sub IsValidCompareToAndEquals()
         Dim _Tag = SampleTag()
         Assert.True(_Tag.IsValid())
         Dim _Later = New Alderex96(Alderex96.FilterValues.Pallet, 3, 2, 14, 36, 0, Alderex96.Tag_Type.Pallet_Tube, "030062")
@@ -119,7 +119,7 @@ Public Class TagStructureTests
     End Sub
 
     <Fact>
-    Public Sub T5_FilterAfiAndGen2PcConversions()
+    Public Sub FilterAfiAndGen2PcConversions()
         Assert.Equal(CByte(10), Alderex96.FilterValueToAFI(Alderex96.FilterValues.Pallet))
         Assert.Equal(Alderex96.FilterValues.Pallet, Alderex96.AFIToFilterValue(10))
         Assert.Equal(&H3109US, Alderex96.FilterValueToGen2PC(Alderex96.FilterValues.Shipping_Case))
@@ -131,7 +131,7 @@ Public Class TagStructureTests
     End Sub
 
     <Fact>
-    Public Sub T5_FilterValueChecksItsRange()
+    Public Sub FilterValueChecksItsRange()
         Dim _Tag = SampleTag()
         _Tag.FilterValue = Alderex96.FilterValues.SingleItem
         Assert.Equal(&H3108US, _Tag.ProtocolControl)
