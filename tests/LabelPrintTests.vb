@@ -75,8 +75,9 @@ Public Class LabelPrintTests
     Public Sub LabelIsStampedWithASerialAndPrinted()
         mForm = mStation.StartStation()
         Dim _Before = mStation.Printer.Received.Length
+        Dim _Count = Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label)
-        Assert.True(StationFixture.Pump(Function() Printed(1)))
+        Assert.True(StationFixture.Pump(Function() Printed(_Count + 1)))
         Assert.True(StationFixture.Pump(Function() mStation.Printer.Received.EndsWith(Tail)))
         Assert.Equal("Barcode or Printing? 30062", mForm.lblMessage.Text)
 
