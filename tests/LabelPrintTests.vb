@@ -37,8 +37,12 @@ Public Class LabelPrintTests
         End If
     End Sub
 
+    Private Function SerialCount() As Integer
+        Return Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
+    End Function
+
     Private Function Printed(Count As Integer) As Boolean
-        Return Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count >= Count
+        Return SerialCount() >= Count
     End Function
 
     Private Function OpenOptions(Code As String, ParamArray OptionsSteps() As Action(Of Form)) As DialogDriver
@@ -75,7 +79,7 @@ Public Class LabelPrintTests
     Public Sub LabelIsStampedWithASerialAndPrinted()
         mForm = mStation.StartStation()
         Dim _Before = mStation.Printer.Received.Length
-        Dim _Count = Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
+        Dim _Count = SerialCount()
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label)
         Assert.True(StationFixture.Pump(Function() Printed(_Count + 1)))
         Assert.True(StationFixture.Pump(Function() mStation.Printer.Received.EndsWith(Tail)))
@@ -95,7 +99,7 @@ Public Class LabelPrintTests
     Public Sub LabelsArrivingTogetherPrintOnceEachInOrder()
         mForm = mStation.StartStation()
         Dim _Before = mStation.Printer.Received.Length
-        Dim _Count = Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
+        Dim _Count = SerialCount()
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label)
         Threading.Thread.Sleep(1000)
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label.Replace("DestZip=30062", "DestZip=30071"))
@@ -124,7 +128,7 @@ Public Class LabelPrintTests
     Public Sub ReprintSendsTheLastLabelAgain()
         mForm = mStation.StartStation()
         mForm.btnReprint.PerformClick()
-        Dim _Before = Regex.Matches(mStation.Printer.Received, "Serial Number: ").Count
+        Dim _Before = SerialCount()
         StationFixture.SendLabel(App.Configuration.ListenerPort, Label)
         Assert.True(StationFixture.Pump(Function() Printed(_Before + 1)))
         mForm.btnReprint.PerformClick()
