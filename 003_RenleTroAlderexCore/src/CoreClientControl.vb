@@ -1031,11 +1031,17 @@ Public Class CoreClientControl
 
     End Sub
 
+    ''' <summary>
+    ''' Subscribes under the lock on mcClient, as every other call on the channel is made: the
+    ''' station already counts as connected, so a request can start before this call returns.
+    ''' </summary>
     Private Function SubscribeToCallBacks() As Boolean
 
         Try
 
-            mcClient.Subscribe()
+            SyncLock mcClient
+                mcClient.Subscribe()
+            End SyncLock
             Return True
 
         Catch ex As Exception
